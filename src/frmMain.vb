@@ -414,9 +414,7 @@ Public Class frmMain
     ''' </summary>
     Friend Sub DisplayNotification(ByVal sText As String, ByVal eIcon As ToolTipIcon)
         Try
-            ' CChar keeps only the carriage return of vbNewLine, so the second and third lines
-            ' keep any leading line feed.
-            Dim sLines() As String = sText.Split(CChar(vbNewLine))
+            Dim sLines() As String = sText.Split({vbNewLine}, StringSplitOptions.None)
             Dim sTipTitle As String = sLines(0)
             Dim sTipLine1 As String = String.Empty
             If sLines.Length > 1 Then sTipLine1 = sLines(1)
@@ -747,8 +745,7 @@ Public Class frmMain
     ''' <remarks></remarks>
     Friend Sub BadgeOff()
         Try
-            ' A count of 1 is never reduced here, so this path never removes the last badge.
-            If m_iBadgeLastOverlayCount > 1 Then
+            If m_iBadgeLastOverlayCount > 0 Then
                 m_iBadgeLastOverlayCount -= 1
                 AddOverlayIcon(m_iBadgeLastOverlayCount)
             End If
@@ -1151,6 +1148,7 @@ Public Class frmMain
 
         Public Sub LogError(ByVal sError As String)
             Try
+                My.Application.Log.WriteEntry(sError, TraceEventType.Error)
             Catch
             End Try
         End Sub
