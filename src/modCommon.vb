@@ -13,7 +13,7 @@ Public Module modCommon
     ''' </summary>
     Public Declare Function DeleteUrlCacheEntry Lib "wininet.dll" Alias "DeleteUrlCacheEntryA" (ByVal lpszUrlName As String) As Boolean
 
-    Private Declare Function MonitorFromWindow Lib "user32.dll" (ByVal hwnd As IntPtr, ByVal dwFlags As Integer) As IntPtr
+    Private Declare Function MonitorFromWindow Lib "User32.dll" (ByVal hwnd As IntPtr, ByVal dwFlags As Integer) As IntPtr
     Private Declare Function GetDpiForMonitor Lib "shcore.dll" (ByVal hmonitor As IntPtr, ByVal dpiType As Integer, ByRef dpiX As UInteger, ByRef dpiY As UInteger) As Integer
     Private Const MONITOR_DEFAULTTONEAREST As Integer = 2
     Private Const MDT_EFFECTIVE_DPI As Integer = 0

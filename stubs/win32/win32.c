@@ -1,5 +1,5 @@
-/* Stand-in for the Windows DLLs that turboExecutive calls (user32, shell32, wininet).
- * Built with gcc into libuser32.so, libshell32.so and libwininet.so beside the exe, where
+/* Stand-in for the Windows DLLs that turboExecutive calls (User32, shell32, wininet).
+ * Built with gcc into libUser32.so, libshell32.so and libwininet.so beside the exe, where
  * Mono looks for <name>.dll. Each call answers as Windows does when it succeeds;
  * ShellExecuteA prints what it would open instead of opening it, and DeleteUrlCacheEntryA
  * prints the url whose cache entry it would delete. */
