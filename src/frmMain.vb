@@ -936,10 +936,24 @@ Public Class frmMain
         ' Image offset
         Dim imageOffset = CInt(ms.Position) + 4
         bw.Write(imageOffset)
-        ' Image data
-        img.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
-        ' The PNG data starts at byte 22 (6-byte header plus one 16-byte entry), so its size is
-        ' the stream position after saving minus 22.
+        ' Image data: a 32-bit DIB (header, bottom-up BGRA rows, then the AND mask), which Mono's
+        ' Icon reads as well as Windows does; Mono cannot read PNG icon data.
+        Using bmp As New Bitmap(img)
+            bw.Write(40)
+            bw.Write(bmp.Width)
+            bw.Write(bmp.Height * 2)
+            bw.Write(CShort(1))
+            bw.Write(CShort(32))
+            bw.Write(New Byte(23) {})
+            For y As Integer = bmp.Height - 1 To 0 Step -1
+                For x As Integer = 0 To bmp.Width - 1
+                    bw.Write(bmp.GetPixel(x, y).ToArgb())
+                Next
+            Next
+            bw.Write(New Byte(((bmp.Width + 31) \ 32) * 4 * bmp.Height - 1) {})
+        End Using
+        ' The image data starts at byte 22 (6-byte header plus one 16-byte entry), so its size is
+        ' the stream position after writing minus 22.
         Dim imageSize = CInt(ms.Position) - imageOffset
         ' Write image size
         ms.Seek(offset, SeekOrigin.Begin)

@@ -21,9 +21,11 @@ Namespace ToastNotificationDesktop
             Dim oArea As Rectangle = Screen.PrimaryScreen.WorkingArea
             oForm.Location = New Point(oArea.Right - oForm.Width - 8, oArea.Bottom - oForm.Height - 8)
 
+            ' turboExecutive passes "file:///" followed by the image's path.
+            Dim sImage As String = If(Image, String.Empty).Replace("file:///", String.Empty)
             Dim iLeft As Integer = 10
-            If Image <> String.Empty AndAlso IO.File.Exists(New Uri(Image).LocalPath) Then
-                oForm.Controls.Add(New PictureBox With {.Image = Drawing.Image.FromFile(New Uri(Image).LocalPath),
+            If IO.File.Exists(sImage) Then
+                oForm.Controls.Add(New PictureBox With {.Image = Drawing.Image.FromFile(sImage),
                                                         .SizeMode = PictureBoxSizeMode.Zoom, .Bounds = New Rectangle(10, 10, 72, 72)})
                 iLeft = 92
             End If
