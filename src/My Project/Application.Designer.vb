@@ -22,6 +22,9 @@ Namespace My
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.turboExecutive.frmMain
+            ' Mono's NotifyIcon does not add itself to the form's components, so closing frmMain
+            ' would leave the tray icon behind and its finalizer hangs the end of the program.
+            AddHandler Me.MainForm.FormClosed, Sub(sender, e) CType(sender, frmMain).nicMain.Dispose()
         End Sub
     End Class
 End Namespace
