@@ -18,15 +18,9 @@ Module Helpers
     End Function
 
     Function GetMember(ByVal oObject As Object, ByVal sName As String) As Object
-        Dim oType As Type = oObject.GetType()
-        Do Until oType Is Nothing
-            Dim oField As FieldInfo = oType.GetField(sName, ANY_MEMBER)
-            If oField IsNot Nothing Then Return oField.GetValue(oObject)
-            Dim oProperty As PropertyInfo = oType.GetProperty(sName, ANY_MEMBER)
-            If oProperty IsNot Nothing Then Return oProperty.GetValue(oObject)
-            oType = oType.BaseType
-        Loop
-        Throw New MissingMemberException(sName)
+        Dim oField As FieldInfo = oObject.GetType().GetField(sName, ANY_MEMBER)
+        If oField IsNot Nothing Then Return oField.GetValue(oObject)
+        Return oObject.GetType().GetProperty(sName, ANY_MEMBER).GetValue(oObject)
     End Function
 
     Function CallMember(ByVal oObject As Object, ByVal sName As String, ParamArray oArgs() As Object) As Object
