@@ -572,8 +572,6 @@ Public Class frmMain
                 Dim iVal As Integer
                 iVal = CType(modCommon.DpiCurrent * iZoom / 96, Int32)
 
-                iVal = CType(modCommon.DpiCurrent * iVal / 96, Int32)
-
                 oWeb.ExecWB(Exec.OLECMDID_OPTICAL_ZOOM, _
                                               execOpt.OLECMDEXECOPT_DONTPROMPTUSER, _
                                               iVal - 0, _
