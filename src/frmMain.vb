@@ -238,8 +238,7 @@ Public Class frmMain
                     ' Opens a url in a web browser
                     ' or allows to download a file.
                     If pIsShellUrl(e.Url) = True Then
-                        Dim nResult As Integer
-                        nResult = ShellExecute(0, "open", e.Url.AbsoluteUri, String.Empty, String.Empty, SW_SHOW)
+                        ShellExecute(0, "open", e.Url.AbsoluteUri, String.Empty, String.Empty, SW_SHOW)
                     End If
                 End If
             End If
@@ -574,7 +573,7 @@ Public Class frmMain
 
                 oWeb.ExecWB(Exec.OLECMDID_OPTICAL_ZOOM, _
                                               execOpt.OLECMDEXECOPT_DONTPROMPTUSER, _
-                                              iVal - 0, _
+                                              iVal, _
                                               IntPtr.Zero)
             End If
         Catch ex As Exception
@@ -790,7 +789,7 @@ Public Class frmMain
             Else
                 Using oOverlay As Bitmap = pGetBadgeIcon(iBadgeCount, False)
                     Using oIcon As Icon = IconFromImage(oOverlay)
-                        m_oTkb.SetOverlayIcon(Me.Handle, CType(oIcon, Icon), String.Empty)
+                        m_oTkb.SetOverlayIcon(Me.Handle, oIcon, String.Empty)
                     End Using
                 End Using
 
@@ -832,11 +831,8 @@ Public Class frmMain
     Private Function pGetBadgeIcon(ByVal iCount As Integer, ByVal bSysTray As Boolean) As Bitmap
         Dim bmpNewBadge As Bitmap = Nothing
         Try
-            Dim iW As Integer = 0
-            Dim iH As Integer = 0
-
-            iW = 16
-            iH = 16
+            Dim iW As Integer = 16
+            Dim iH As Integer = 16
 
             Dim oRect As New Rectangle(0, 0, iW, iW)
 
@@ -1061,8 +1057,7 @@ Public Class frmMain
                 sMsg = sMsg.Replace("[1]", "(" & e.Result & ")")
 
                 If MessageBox.Show(Me, sMsg, My.Application.Info.Title, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                    Dim nResult As Integer
-                    nResult = ShellExecute(0, "open", "https://app.example/monitor_extras/urlredirect/upgrade.php?os=win&l=" & pGetStorage("lang", "en"), String.Empty, String.Empty, SW_SHOW)
+                    ShellExecute(0, "open", "https://app.example/monitor_extras/urlredirect/upgrade.php?os=win&l=" & pGetStorage("lang", "en"), String.Empty, String.Empty, SW_SHOW)
                 End If
             End If
 
