@@ -614,7 +614,7 @@ Public Class frmMain
     ''' <summary>
     ''' WM_DISPLAYCHANGE is sent when the display resolution changes.
     ''' </summary>
-    Private Const WM_DISPLAYCHANGE As Integer = 126&
+    Private Const WM_DISPLAYCHANGE As Integer = &H7E
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         Select Case m.Msg
             Case WM_DISPLAYCHANGE
@@ -1057,7 +1057,7 @@ Public Class frmMain
                 sMsg = sMsg.Replace("[1]", "(" & e.Result & ")")
 
                 If MessageBox.Show(Me, sMsg, My.Application.Info.Title, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                    ShellExecute(0, "open", "https://app.example/monitor_extras/urlredirect/upgrade.php?os=win&l=" & pGetStorage("lang", "en"), String.Empty, String.Empty, SW_SHOW)
+                    ShellExecute(0, "open", URL_EXTRAS & "urlredirect/upgrade.php?os=win&l=" & pGetStorage("lang", "en"), String.Empty, String.Empty, SW_SHOW)
                 End If
             End If
 
