@@ -229,10 +229,10 @@ Public Class frmMain
                 e.Cancel = True
 
 
-                Dim sRd As String = e.Url.ToString()
+                Dim sUrl As String = e.Url.ToString()
                 ' Links inside the monitor site are cancelled and not opened anywhere; only other
                 ' URLs reach the shell.
-                If sRd.StartsWith(URL_MONITOR) = False Then
+                If sUrl.StartsWith(URL_MONITOR) = False Then
                     ' EXTERNAL URLs ONLY:
 
                     ' Opens a url in a web browser
@@ -595,8 +595,8 @@ Public Class frmMain
                         ' Per-monitor DPI is available only from Windows 8.1 onward.
                         If OSVersionInfo.Version >= WindowsVersions.Win81 Then
                             Dim oRef As New DpiReferenceForm(Me)
-                            Dim sNewDpi As Single = modCommon.GetDpiAware(oRef)
-                            If sNewDpi <> m_snLastDpi Then
+                            Dim snNewDpi As Single = modCommon.GetDpiAware(oRef)
+                            If snNewDpi <> m_snLastDpi Then
                                 modCommon.glb_FormDpiRef = oRef
                                 modCommon.ScaleForm(Me, m_snLastDpi, True)
 
@@ -620,8 +620,8 @@ Public Class frmMain
             Case WM_DISPLAYCHANGE
                 If OSVersionInfo.Version >= WindowsVersions.Win81 Then
                     Dim oRef As New DpiReferenceForm(Me)
-                    Dim sNewDpi As Single = modCommon.GetDpiAware(oRef)
-                    If sNewDpi <> m_snLastDpi Then
+                    Dim snNewDpi As Single = modCommon.GetDpiAware(oRef)
+                    If snNewDpi <> m_snLastDpi Then
                         modCommon.glb_FormDpiRef = oRef
                         Me.Cursor = Cursors.WaitCursor
                         modCommon.ScaleForm(Me, m_snLastDpi, True)
@@ -834,7 +834,7 @@ Public Class frmMain
             Dim iW As Integer = 16
             Dim iH As Integer = 16
 
-            Dim oRect As New Rectangle(0, 0, iW, iW)
+            Dim oRect As New Rectangle(0, 0, iW, iH)
 
             bmpNewBadge = New Bitmap(iW, iH)
 
@@ -856,12 +856,12 @@ Public Class frmMain
                     oGraph.DrawEllipse(oBorderPen, oRect)
                 End Using
 
-                Dim iNewCount As String = CStr(iCount)
+                Dim sCount As String = CStr(iCount)
                 Dim sizeFont As Single = 0.0F
                 If bSysTray = True Then
                     ' The tray badge has room for one digit only: 10 or more is shown as "+".
                     If iCount > 9 Then
-                        iNewCount = "+"
+                        sCount = "+"
                         sizeFont = 10.0F
                     Else
                         sizeFont = 9.0F
@@ -883,7 +883,7 @@ Public Class frmMain
                     Using oFontBadge As New Font(Me.Font.Name, sizeFont, FontStyle.Bold)
                         oSFormat.Alignment = StringAlignment.Center
                         oSFormat.LineAlignment = StringAlignment.Center
-                        oGraph.DrawString(iNewCount, oFontBadge, Brushes.White, oRect, oSFormat)
+                        oGraph.DrawString(sCount, oFontBadge, Brushes.White, oRect, oSFormat)
                     End Using
                 End Using
             End Using
@@ -925,7 +925,7 @@ Public Class frmMain
         bw.Write(CShort(0))
         ' Image size
         Dim offset As Long = ms.Position
-        ' Size placeholder, patched once the PNG has been written and its length is known.
+        ' Size placeholder, patched once the image data has been written and its length is known.
         bw.Write(0)
         ' Image offset
         Dim imageOffset = CInt(ms.Position) + 4
